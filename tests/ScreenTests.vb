@@ -42,3 +42,36 @@ Public Class ScreenTests
         f.Close()
     End Sub
 End Class
+
+''' <summary>The writing-service screens against the stand-in.</summary>
+Public Class ReviewTests
+
+    <Fact>
+    Public Sub ApprovalPostsToTheServiceAndTheArticleLeavesPending()
+        SignIn()
+        Assert.Contains("5003", PendingArticleIds())
+        Dim f As New frm_iWriter_ApproveReject With {.sProjID = "101", .sArtID = "5003"}
+        f.Show()
+        f.rbApprove.Checked = True
+        f.cboRating.SelectedIndex = 2
+        Dim ui As New UI
+        ui.Run(Sub() f.cmdSubmit.PerformClick())
+        Assert.Equal({"Article Marketing Robot: Article status has been updated"}, ui.Messages)
+        Assert.False(f.Visible)
+        Assert.DoesNotContain("5003", PendingArticleIds())
+        Assert.Contains("compost bins", Ask("download_articles", "<proj_id>101</proj_id>").ToString())
+    End Sub
+
+    <Fact>
+    Public Sub ReplyOtherThanOkLeavesTheScreenOpen()
+        SignIn()
+        Dim f As New frm_iWriter_ApproveReject With {.sProjID = "101", .sArtID = "9999"}
+        f.Show()
+        f.rbApprove.Checked = True
+        Dim ui As New UI
+        ui.Run(Sub() f.cmdSubmit.PerformClick())
+        Assert.Empty(ui.Messages)
+        Assert.True(f.Visible)
+        f.Close()
+    End Sub
+End Class

@@ -1,0 +1,23 @@
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Talks to the writing-service stand-in (started by the README command, see .ci/run) through the
+''' program's own cls_Nav, as the screens do.
+''' </summary>
+Public Module Server
+    Public Sub SignIn(Optional ByVal user As String = "demo", Optional ByVal key As String = "demo-key")
+        appData.sIWriterUsername = user
+        appData.sIWriterAPIKey = key
+    End Sub
+
+    ''' <summary>Posts one request and returns the reply document.</summary>
+    Public Function Ask(ByVal func As String, Optional ByVal extra As String = "") As XElement
+        Dim req As New Chilkat.HttpRequest
+        req.AddParam("xml", "<request><user_id>demo</user_id><api_key>demo-key</api_key><func_name>" & func & "</func_name>" & extra & "</request>")
+        Return XElement.Parse(New cls_Nav().ChilkatSubmit("https://www.iwriter.com/api/", req, New Chilkat.Http, False, "", 1, -1))
+    End Function
+
+    Public Function PendingArticleIds() As List(Of String)
+        Return Ask("get_pending_articles").Elements("article").Select(Function(a) a.Element("article_id").Value).ToList()
+    End Function
+End Module
