@@ -27,5 +27,22 @@ Public Class cls_Nav
         Return ""
     End Function
 
+    ''' <summary>Posts req to url once, as the hosted-database calls do, and returns the reply text.</summary>
+    Public Function ChilkatSubmitRS(ByVal url As String, ByVal req As Chilkat.HttpRequest, ByVal http As Chilkat.Http) As String
+        Return ChilkatSubmit(url, req, http, False, "", 1, -1)
+    End Function
+
+    ''' <summary>Fetches url with a GET through the given http and returns the body, or "".</summary>
+    Public Function ckQuick(ByVal url As String, ByVal http As Chilkat.Http) As String
+        Return If(http.QuickGetStr(url), "")
+    End Function
+
+    ''' <summary>Fetches url with a GET and returns the body's bytes, or Nothing when nothing came back.</summary>
+    Public Function ckQuickNoHTTPBytes(ByVal url As String) As Byte()
+        Dim http As New Chilkat.Http
+        http.UnlockComponent(appData.unlockChilkatHTTP)
+        Return http.QuickGet(url)
+    End Function
+
 End Class
 End Namespace

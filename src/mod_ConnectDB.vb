@@ -256,7 +256,7 @@ GetRecordErr:
             cmd.Parameters.AddWithValue("@name", TableName)
 
             Dim r As System.Data.SQLite.SQLiteDataReader = cmd.ExecuteReader()
-            If r("name") IsNot DBNull.Value Then
+            If r.Read() AndAlso r("name") IsNot DBNull.Value Then
                 bResult = True
             Else
                 bResult = False

@@ -227,7 +227,7 @@ Module mod_FileIO
     Public Sub CopyFile(ByVal infile As String)
         Dim sNewName As String
         Dim a() As String
-        a = Split(infile, "\") ''' Need to strip off the new name from path in infile
+        a = Split(Replace(infile, "/", "\"), "\") ''' Need to strip off the new name from path in infile
         sNewName = a(UBound(a))
 
         If FileExists(infile) = True Then
@@ -357,6 +357,17 @@ L0:
             If Not b Then i = i + 1
             If i >= 3 Then b = True
         Loop Until b
+    End Sub
+
+    ''' <summary>
+    ''' Writes sText to sFile in the named encoding ("UTF-16" and the like), appending when bAppend is
+    ''' set; with bCreateFolder the file's folder is made first when it is missing.
+    ''' </summary>
+    Public Sub WriteToFile(ByVal sFile As String, ByVal sText As String, ByVal bAppend As Boolean, ByVal sEncoding As String, ByVal bCreateFolder As Boolean)
+        If bCreateFolder Then Directory.CreateDirectory(Path.GetDirectoryName(Replace(sFile, "\", Path.DirectorySeparatorChar)))
+        Dim sw As New StreamWriter(sFile, bAppend, System.Text.Encoding.GetEncoding(sEncoding))
+        sw.Write(sText)
+        sw.Close()
     End Sub
 
     Public Function GetNumFiles(ByVal strFile As String) As Integer

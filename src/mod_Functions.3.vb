@@ -70,13 +70,6 @@ Partial Module mod_Functions
 
 
 #Region " Startup "
-    Public Enum StartupCheckCriteria
-        NameOnly
-        PathOnly
-        Either
-        Both
-    End Enum
-
     Public Property Runonstartup(Optional ByVal CommandLine As String = Nothing, Optional ByVal Criteria As StartupCheckCriteria = StartupCheckCriteria.Either) As Boolean
         Get
             Try

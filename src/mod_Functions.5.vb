@@ -7,8 +7,6 @@ Imports JRO
 Namespace ArticleMarketingRobot
 Partial Module mod_Functions
 
-    Const CSIDL_BITBUCKET As Int32 = &HA
-
 #Region "DB Access"
 
 
@@ -286,7 +284,7 @@ Partial Module mod_Functions
             ' <b>Hi</b> </a> becomes "Hi".
             Dim sAnchor As String = Regex.Replace(sLink, "\s*<.*?>\s*", "", RegexOptions.Singleline)
             la.anchor = sAnchor
-            GetURLandAnchor(i) = la
+            GetURLandAnchor.SetValue(la, i)
             i += 1
         Next
     End Function

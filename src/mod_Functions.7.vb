@@ -7,8 +7,6 @@ Imports System.Management
 Namespace ArticleMarketingRobot
 Partial Module mod_Functions
 
-    Private Const CSIDL_BITBUCKET As Integer = 10
-
 #Region "      AB - Load Data ------------------------------------------------------------------------------------------"
     ''' <summary>
     ''' Signs in to the article-writing service, then reuses the returned session token for three

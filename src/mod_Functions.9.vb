@@ -147,20 +147,6 @@ Partial Module mod_Functions
         Return sHtml
     End Function
 
-    Private Structure ITEMIDLIST
-        Public mkid As SHITEMID
-    End Structure
-    ''' <summary>
-    ''' Holds a URL together with its anchor text.
-    ''' </summary>
-    Public Structure LA_Struct
-        Public url As String
-        Public anchor As String
-    End Structure
-    Private Structure SHITEMID
-        Public cb As Long
-        Public abID As Byte
-    End Structure
     Public Enum StartupCheckCriteria As Integer
         Either = 0
         PathOnly = 1

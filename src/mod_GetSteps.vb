@@ -583,5 +583,17 @@ Module mod_GetSteps
         Return "true"
     End Function
 
+    ''' <summary>
+    ''' The value of the first step of site type sType whose command is sCommand, or "" when there is
+    ''' none; GetLoginDetails reads a site type's LOGINHOW this way.
+    ''' </summary>
+    Public Function GetFromSteps(ByVal sType As String, ByVal sCommand As String, ByVal steps() As steps_type) As String
+        If steps Is Nothing Then Return ""
+        For Each s In steps
+            If s.type = sType AndAlso s.command = sCommand Then Return s.value
+        Next
+        Return ""
+    End Function
+
 End Module
 End Namespace
