@@ -100,6 +100,7 @@ Partial Class frmMain
         Dim tools As New FlowLayoutPanel With {.Dock = DockStyle.Top, .AutoSize = True}
         tools.Controls.Add(Me.cmdKeywordTool)
         Me.Controls.Add(tools)
+        If StatusBar.IsDisposed Then StatusBar = New ProgressStatus 'a main window that closed took its status bar with it
         Me.Controls.Add(StatusBar)
         Me.Name = "frmMain"
         Me.Text = "Article Marketing Robot"

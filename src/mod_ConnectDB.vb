@@ -262,6 +262,7 @@ GetRecordErr:
                 bResult = False
             End If
 
+            r.Close()
             cmd.Dispose()
             conn.Close()
 
