@@ -80,7 +80,8 @@ Partial Class frmMain
         Me.browser = New WebBrowser With {.Name = "browser", .Size = New Size(760, 200), .Visible = False}
 
         Me.SuspendLayout()
-        AddPage("Writing Service", Me.txtiWriterUsername, Me.txtiWriterAPIKey, Me.cmdiWriterLoad, Me.chkiWriterShowArchived, _
+        AddPage("Writing Service", New Label With {.Text = "User ID:", .AutoSize = True}, Me.txtiWriterUsername, _
+                New Label With {.Text = "API Key:", .AutoSize = True}, Me.txtiWriterAPIKey, Me.cmdiWriterLoad, Me.chkiWriterShowArchived, _
                 Me.cmdiWriterNewProject, Me.cmdiWriterReview, Me.lbliWriterBalance, Me.lstiWriterProjects, Me.lstiWriterArticles)
         AddPage("Article", Me.pArticle, Me.tbTitle, Me.tbSummary, Me.tbBody, Me.tbRes, Me.tbKeys, Me.tbCats, _
                 Me.tbResourceProfile, Me.cboResourceProfile, Me.lstDef, Me.lstGroups)

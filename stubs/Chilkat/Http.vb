@@ -34,7 +34,6 @@ Namespace Chilkat
     End Class
 
     Public Class HttpResponse
-        Public Property StatusCode As Integer
         Public Property BodyStr As String
         Friend Property Body As Byte()
     End Class
@@ -73,13 +72,11 @@ Namespace Chilkat
             Return Send("POST", url, req.EncodedParams())
         End Function
 
-        ''' <summary>Sends req to domain:port at req.Path, as a form post after UsePost, else as a GET with a query.</summary>
+        ''' <summary>Sends req to domain:port at req.Path, as a form post after UsePost, else as a plain GET.</summary>
         Public Function SynchronousRequest(ByVal domain As String, ByVal port As Integer, ByVal ssl As Boolean, ByVal req As HttpRequest) As HttpResponse
             If InStr(domain, "://") > 0 Then domain = GetDomain(domain)
             Dim url = If(ssl, "https://", "http://") & domain & ":" & port & "/" & req.Path.TrimStart("/"c)
-            If req.Verb = "POST" Then Return Send("POST", url, req.EncodedParams())
-            If req.Params.Count > 0 Then url &= "?" & req.EncodedParams()
-            Return Send("GET", url, Nothing)
+            Return Send(req.Verb, url, If(req.Verb = "POST", req.EncodedParams(), Nothing))
         End Function
 
         Private Function Send(ByVal verb As String, ByVal url As String, ByVal form As String) As HttpResponse
@@ -105,7 +102,7 @@ Namespace Chilkat
                 Using answer
                     Dim ms As New IO.MemoryStream
                     answer.GetResponseStream().CopyTo(ms)
-                    Dim resp As New HttpResponse With {.StatusCode = CInt(answer.StatusCode), .Body = ms.ToArray()}
+                    Dim resp As New HttpResponse With {.Body = ms.ToArray()}
                     resp.BodyStr = Encoding.UTF8.GetString(resp.Body)
                     Return resp
                 End Using
