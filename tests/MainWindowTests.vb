@@ -134,25 +134,40 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Public Sub NewProjectWithoutATitlePostsNothing()
+    Public Sub NewProjectRefusesMissingFieldsInOrderAndShowsTheServiceError()
         main.cmdiWriterLoad.PerformClick()
-        Dim before = main.lstiWriterProjects.Items.Count
+        Dim before = Ask("get_projects", "<show_archived>0</show_archived>").Elements("project").Count()
         Dim ui As New UI
         Dim form As frm_iWriter_NewProject = Nothing
         ui.Run(Sub() main.cmdiWriterNewProject.PerformClick(),
                Function()
                    form = UI.Open(Of frm_iWriter_NewProject)()
                    If form Is Nothing OrElse Not form.Visible Then Return False
-                   form.txtKeywords.Text = "a"
-                   form.txtPurpose.Text = "b"
+                   form.txtKeywords.Text = "tents"
+                   form.txtPurpose.Text = "Guides"
+                   form.cmdPost.PerformClick()
+                   form.txtTitle.Text = "Trips"
+                   form.cmdPost.PerformClick()
+                   form.cboCategory.SelectedIndex = 1
+                   form.txtKeywords.Text = ""
+                   form.cmdPost.PerformClick()
+                   form.txtKeywords.Text = "tents"
+                   form.txtPurpose.Text = ""
+                   form.cmdPost.PerformClick()
+                   ' Only commas: the screen counts no keyword but posts, and the service refuses.
+                   form.txtKeywords.Text = ", ,"
+                   form.txtPurpose.Text = "Guides"
                    form.cmdPost.PerformClick()
                    Return True
                End Function,
                Function()
+                   Assert.True(form.Visible)
                    form.cmdCancel.PerformClick()
                    Return True
                End Function)
-        Assert.Equal({"Article Marketing Robot: Please provide a title."}, ui.Messages)
+        Assert.Equal({"Please provide a title.", "Please select a category.", "Please provide at least one keyword.",
+                      "Please provide the article purpose.", "Project Creation Failed - Missing keywords."},
+                     ui.Messages.Select(Function(m) m.Replace("Article Marketing Robot: ", "")))
         Assert.Equal(before, Ask("get_projects", "<show_archived>0</show_archived>").Elements("project").Count())
     End Sub
 End Class
