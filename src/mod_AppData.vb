@@ -41,7 +41,7 @@ Public Class cls_AppData
     Public sValidationDelimiter As String = ""
     Public AMR_trialTime As Long
     Public BKA_trialTime As Long
-    Public trialLinks() As String = {""}
+    Public trialLinks() As String
     Public AMR_sRawSites As String = ""
     Public BKA_sRawSites As String = ""
     Public bAllowPublicImport As Boolean
