@@ -26,7 +26,6 @@ Namespace ADODB
         adDouble = 5
         adDate = 7
         adBoolean = 11
-        adBigInt = 20
         adVarWChar = 202
     End Enum
 

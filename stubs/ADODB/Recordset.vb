@@ -30,7 +30,6 @@ Namespace ADODB
         Public Sub Open(Optional ByVal Source As Object = Nothing, Optional ByVal ActiveConnection As Object = Nothing,
                         Optional ByVal CursorType As CursorTypeEnum = CursorTypeEnum.adOpenForwardOnly,
                         Optional ByVal LockType As LockTypeEnum = LockTypeEnum.adLockReadOnly, Optional ByVal Options As Integer = -1)
-            If ActiveConnection IsNot Nothing Then Me.ActiveConnection = ActiveConnection
             If Not IO.File.Exists(CStr(Source)) Then Throw New Runtime.InteropServices.COMException("No engine here runs: " & CStr(Source))
             Dim doc As New XmlDocument
             doc.Load(CStr(Source))
@@ -57,18 +56,15 @@ Namespace ADODB
             If type = "string" Then Return text
             If text = "" Then Return DBNull.Value
             Select Case type
-                Case "int", "i4", "i2", "ui1"
+                Case "int"
                     Dim i As Integer
                     If Integer.TryParse(text, NumberStyles.Any, CultureInfo.InvariantCulture, i) Then Return i
-                Case "i8"
-                    Dim l As Long
-                    If Long.TryParse(text, NumberStyles.Any, CultureInfo.InvariantCulture, l) Then Return l
-                Case "float", "r8", "r4", "number"
+                Case "float"
                     Dim d As Double
                     If Double.TryParse(text, NumberStyles.Any, CultureInfo.InvariantCulture, d) Then Return d
                 Case "boolean"
                     Return text = "1" OrElse text = "-1" OrElse text.ToLowerInvariant() = "true"
-                Case "dateTime", "date"
+                Case "dateTime"
                     Dim t As Date
                     If Date.TryParse(text, CultureInfo.InvariantCulture, DateTimeStyles.None, t) Then Return t
             End Select
@@ -183,11 +179,10 @@ Namespace ADODB
         Public ReadOnly Property Type As DataTypeEnum
             Get
                 Select Case owner.Types(index)
-                    Case "int", "i4", "i2", "ui1" : Return DataTypeEnum.adInteger
-                    Case "i8" : Return DataTypeEnum.adBigInt
-                    Case "float", "r8", "r4", "number" : Return DataTypeEnum.adDouble
+                    Case "int" : Return DataTypeEnum.adInteger
+                    Case "float" : Return DataTypeEnum.adDouble
                     Case "boolean" : Return DataTypeEnum.adBoolean
-                    Case "dateTime", "date" : Return DataTypeEnum.adDate
+                    Case "dateTime" : Return DataTypeEnum.adDate
                 End Select
                 Return DataTypeEnum.adVarWChar
             End Get
