@@ -16,7 +16,9 @@ Partial Class frmMain
     Private components As System.ComponentModel.IContainer
 
     ''' <summary>
-    ''' Plain layout: one tab page for each part of the program, its controls flowing in order.
+    ''' Plain layout: one tab page for each part of the program, its controls flowing in order. The
+    ''' article, site, article builder and report controls are created for the modules that name them
+    ''' but are on no page: no screen or handler of the program uses them.
     ''' </summary>
     Private Sub InitializeComponent()
         Me.TabMain = New TabControl With {.Name = "TabMain", .Dock = DockStyle.Fill}
@@ -83,14 +85,6 @@ Partial Class frmMain
         AddPage("Writing Service", New Label With {.Text = "User ID:", .AutoSize = True}, Me.txtiWriterUsername, _
                 New Label With {.Text = "API Key:", .AutoSize = True}, Me.txtiWriterAPIKey, Me.cmdiWriterLoad, Me.chkiWriterShowArchived, _
                 Me.cmdiWriterNewProject, Me.cmdiWriterReview, Me.lbliWriterBalance, Me.lstiWriterProjects, Me.lstiWriterArticles)
-        AddPage("Article", Me.pArticle, Me.tbTitle, Me.tbSummary, Me.tbBody, Me.tbRes, Me.tbKeys, Me.tbCats, _
-                Me.tbResourceProfile, Me.cboResourceProfile, Me.lstDef, Me.lstGroups)
-        AddPage("Sites", Me.gridSites, Me.grid_bka_sites, Me.cboDirGroups, Me.cbo_bka_groups, Me.chkAS, Me.chkElgg, Me.chkPHPFox, _
-                Me.chkPLD, Me.chkYAD, Me.chkConfirmAfterSU, Me.chk_bka_ConfirmAfterSU, Me.cmdSignUp, Me.cmdConfirm, Me.cmdStop, _
-                Me.cmd_bka_signup, Me.cmd_bka_Confirm, Me.cmd_bka_stop, Me.lblMoreAMRSites)
-        AddPage("Article Builder", Me.txtABUsername, Me.txtABPassword, Me.cboABCatetories, Me.cboABMinWords, _
-                Me.cboABNumArticles, Me.cboABResourceProfile, Me.lblABApi)
-        AddPage("Report", Me.tbReport, Me.browser)
         '
         'frmMain
         '

@@ -50,7 +50,9 @@ Public Class frmMain
         If lstiWriterProjects.SelectedIndex >= 0 Then LoadiWriterArticles()
     End Sub
 
+    ''' <summary>Opens the New Project screen once the service has taken the credentials.</summary>
     Private Sub cmdiWriterNewProject_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdiWriterNewProject.Click
+        If Object.Equals(LoadiWriterProjects(), False) Then Exit Sub 'False: the service refused the credentials
         Using f As New frm_iWriter_NewProject
             f.ShowDialog()
         End Using

@@ -2,7 +2,6 @@ Imports System.IO
 
 ''' <summary>
 ''' The main window as the program starts it: the default instance that the modules name frmMain.
-''' The writing-service tests need the stand-in running (README).
 ''' </summary>
 Public Class MainWindowTests
     Implements IDisposable
@@ -68,11 +67,17 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
-    Public Sub WrongCredentialsShowAZeroBalance()
+    Public Sub WrongCredentialsShowAZeroBalanceAndOpenNoNewProjectScreen()
         main.txtiWriterUsername.Text = "demo"
         main.txtiWriterAPIKey.Text = "wrong"
         main.cmdiWriterLoad.PerformClick()
         Assert.Equal("Current Balance: $0.00", main.lbliWriterBalance.Text)
+
+        main.lbliWriterBalance.Text = ""
+        Call New UI().Run(Sub() main.cmdiWriterNewProject.PerformClick())
+        Assert.Equal("Current Balance: $0.00", main.lbliWriterBalance.Text)
+        Assert.Null(UI.Open(Of frm_iWriter_NewProject)())
+        Assert.True(main.Visible)
     End Sub
 
     <Fact>

@@ -1,10 +1,19 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' Talks to the writing-service stand-in (started by the README command, see .ci/run) through the
-''' program's own cls_Nav, as the screens do.
+''' Starts the writing-service stand-in with its sample data, once for the run, on the port that the
+''' setting Chilkat.HostMap names, and talks to it through the program's own cls_Nav, as the screens do.
 ''' </summary>
 Public Module Server
+    Sub New()
+        Dim port = Split(Configuration.ConfigurationManager.AppSettings("Chilkat.HostMap"), ":").Last()
+        Dim dir = AppDomain.CurrentDomain.BaseDirectory
+        Dim stub = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo(IO.Path.Combine(dir, "iWriterServer.exe"), port & " """ & IO.Path.Combine(dir, "sample-data.xml") & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        AddHandler AppDomain.CurrentDomain.DomainUnload, Sub() stub.Kill()
+        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() stub.Kill()
+        stub.StandardOutput.ReadLine() 'the stand-in's "listening on ..." once it takes requests
+    End Sub
+
     Public Sub SignIn(Optional ByVal user As String = "demo", Optional ByVal key As String = "demo-key")
         appData.sIWriterUsername = user
         appData.sIWriterAPIKey = key
