@@ -19,7 +19,7 @@ Friend NotInheritable Class cls_GetURLandAnchor
 
         ' 1.) Find all matches of anchor pattern.
         Dim m1 As MatchCollection = Regex.Matches(file,
-          "(<a.*?>.*?</a>)", RegexOptions.Singleline)
+          "(<a\b.*?>.*?</a>)", RegexOptions.Singleline)
 
         ' 2.) Loop over each match.
         Dim m2 As Match

@@ -55,7 +55,7 @@ Public Class cls_dbData
             req.AddParam("cb", appData.sSerial)
             req.AddParam("func", "insert")
             req.AddParam("table", "_" & sTable)
-            Return New cls_Nav().ChilkatSubmitRS("http://" & appData.sURL & "/db/insert.php", req, http)
+            Return New cls_Nav().ChilkatSubmitRS("https://" & appData.sURL & "/db/insert.php", req, http)
         End If
 
         Using conn As New SQLiteConnection("Data Source=" & If(sDBLoc = "", appData.dbLoc, sDBLoc) & ";")

@@ -41,6 +41,7 @@ Public Class frm_KeywordTool
         Dim idx2 As Integer
 
         bStop = False
+        cmdStart.Enabled = False
         sChars = ""
         sPhrases = txtPhrases.Text
         sToken = Split(sPhrases, "")
@@ -83,10 +84,10 @@ Public Class frm_KeywordTool
 
                     ' Entries before index 3 are skipped; the second field of each remaining entry
                     ' is kept only if not yet collected and at least as long as the trimmed
-                    ' phrase.
+                    ' phrase. An entry without a second field is skipped.
                     For idx2 = 3 To UBound(oResults)
                         oKeywords = Split(oResults(idx2), "")
-                        If Array.IndexOf(sKeywords, oKeywords(1)) = -1 AndAlso oKeywords(1).Length >= Len(sTok) Then
+                        If UBound(oKeywords) > 0 AndAlso Array.IndexOf(sKeywords, oKeywords(1)) = -1 AndAlso oKeywords(1).Length >= Len(sTok) Then
                             sKeywords(iCount) = oKeywords(1)
                             iCount += 1
                             ReDim Preserve sKeywords(iCount)
@@ -107,6 +108,7 @@ Public Class frm_KeywordTool
             End If
             Application.DoEvents()
         Next
+        cmdStart.Enabled = True
     End Sub
 
     Private Sub cmdClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdClose.Click

@@ -30,8 +30,9 @@ Public Class frm_iWriter_NewProject
 
     ''' <summary>
     ''' Both requests share one Http object and one XmlDocument; each LoadXml replaces the previous
-    ''' document. Each reply is expected to hold the element being selected: with none, Item(0) is
-    ''' Nothing and the following line throws.
+    ''' document, and a reply that is no XML (none at all, or a refusal in plain text) loads
+    ''' nothing. A reply without a balance element leaves the balance at 0, and one without
+    ''' categories leaves only the prompt.
     ''' </summary>
     Private Sub GetDetails()
 
@@ -61,9 +62,9 @@ Public Class frm_iWriter_NewProject
         req = New Chilkat.HttpRequest
         req.AddParam("xml", reqstr)
         resp = lclass.ChilkatSubmit("https://www.iwriter.com/api/", req, http, False, "", 1, -1)
-        xml.LoadXml(resp)
+        If LTrim(resp).StartsWith("<") Then xml.LoadXml(resp)
         nodList = xml.SelectNodes("/result/balance")
-        Me.dBalance = CDbl(nodList.Item(0).InnerText)
+        If nodList.Count > 0 Then Me.dBalance = Val(nodList.Item(0).InnerText)
 
         'get categories
         reqstr = <request>
@@ -76,7 +77,7 @@ Public Class frm_iWriter_NewProject
         req = New Chilkat.HttpRequest
         req.AddParam("xml", reqstr)
         resp = lclass.ChilkatSubmit("https://www.iwriter.com/api/", req, http, False, "", 1, -1)
-        xml.LoadXml(resp)
+        If LTrim(resp).StartsWith("<") Then xml.LoadXml(resp)
         nodList = xml.SelectNodes("/result/category")
         Me.cboCategory.Items.Clear()
         Me.cboCategory.Items.Add("Select a Category")

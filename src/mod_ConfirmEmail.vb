@@ -87,6 +87,8 @@ Module mod_ConfirmEmail
             ' The pattern matches the literal "[amr]", and fields arrive in the order email,
             ' username, password, idno, success, type, with an optional product.
             result = Regex.Split(results(x), "\[amr]")
+            ' A record with fewer than six fields is skipped.
+            If UBound(result) < 5 Then Continue For
             res.emailaddy = result(0)
             res.uname = result(1)
             res.pword = result(2)
@@ -182,7 +184,7 @@ Module mod_ConfirmEmail
     End Sub
 
     Dim sJudge As String
-    Private Sub oConfirm_Complete(ByVal sitesIndex As Integer, ByVal bSuccess As Boolean, ByVal emailAddy As String, ByVal uname As String, ByVal pword As String)
+    Private Sub oConfirm_Complete(ByVal sitesIndex As Integer, ByVal bSuccess As Boolean, ByVal emailAddy As String, ByVal uname As String, ByVal pword As String) Handles oConfirm.Complete
         If oConfirm Is Nothing Then Exit Sub
         SyncLock oConfirm
             ' An emailAddy of "-1" only frees a throttle slot and adds no report line.

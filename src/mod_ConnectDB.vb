@@ -142,6 +142,7 @@ Module mod_ConnectDB
 GetRecordErr:
 
         If Err.Number <> 0 Then
+            If database.State = 1 Then database.Close()
             bSuccess = False
             Windows.Forms.Application.DoEvents()
         End If
@@ -169,6 +170,7 @@ GetRecordErr:
 GetRecordErr:
 
         If Err.Number <> 0 Then
+            If database.State = 1 Then database.Close()
             bSuccess = False
             Windows.Forms.Application.DoEvents()
         End If
@@ -342,9 +344,13 @@ TableExistsErr:
 
         Dim sSql1 As String = ""
         sSql1 = "aLTER TABLE accounts ALTER COLUMN email TEXT(200)"
+        runSQL(sSql1)
 
         sSql1 = "aLTER TABLE blacklist ALTER COLUMN email TEXT(250)"
         'Execute the SQL Command
+        runSQL(sSql1)
+
+        sSql1 = "CREATE TABLE xxIncreaseEmailFieldSize ([id] number);"
         runSQL(sSql1)
 
     End Sub
@@ -503,7 +509,7 @@ TableExistsErr:
         Dim sSql As String
         Dim bGet As Boolean
 
-        sSql = "SELECT  email, articleid, articlesubid, idno, articletitle FROM (ArticlesToSites) WHERE InStr([articletitle],'{') = true"
+        sSql = "SELECT  email, articleid, articlesubid, idno, articletitle FROM (ArticlesToSites) WHERE InStr([articletitle],'{') > 0"
         bGet = DoGetRecord(sSql, db3, rs3, appData.dbLoc)
 
 
@@ -562,7 +568,7 @@ DoClose:
         If InStr(LCase(appData.dbLoc), ".mdb") > 0 Then
             If Not DoesFieldExist("dirgroups", "product") Then
 
-                Dim sSql1 As String = "alter table dirgroups ADD COLUMN [product] text(10) default 'amr')"
+                Dim sSql1 As String = "alter table dirgroups ADD COLUMN [product] text(10) default 'amr'"
 
                 'Execute the SQL Command
                 runSQL(sSql1)
@@ -578,7 +584,7 @@ DoClose:
         If InStr(LCase(appData.dbLoc), ".mdb") > 0 Then
             If Not DoesFieldExist("bookmarkaccounts", "displayname") Then
 
-                Dim sSql1 As String = "alter table bookmarkaccounts ADD COLUMN [displayname] MEMO)"
+                Dim sSql1 As String = "alter table bookmarkaccounts ADD COLUMN [displayname] MEMO"
 
                 'Execute the SQL Command
                 runSQL(sSql1)
@@ -593,7 +599,7 @@ DoClose:
         If InStr(LCase(appData.dbLoc), ".mdb") > 0 Then
             If Not DoesFieldExist("bookmarkstosites", "BookmarkTitle") Then
 
-                Dim sSql1 As String = "alter table bookmarkstosites ADD COLUMN [BookmarkTitle] MEMO default '')"
+                Dim sSql1 As String = "alter table bookmarkstosites ADD COLUMN [BookmarkTitle] MEMO default ''"
 
                 'Execute the SQL Command
                 runSQL(sSql1)
@@ -610,7 +616,7 @@ DoClose:
         If InStr(LCase(appData.dbLoc), ".mdb") > 0 Then
             If Not DoesFieldExist("bookmarks", "fetchspun") Then
 
-                Dim sSql1 As String = "alter table bookmarks ADD COLUMN [fetchspun] bit)"
+                Dim sSql1 As String = "alter table bookmarks ADD COLUMN [fetchspun] bit"
 
                 'Execute the SQL Command
                 runSQL(sSql1)
@@ -626,7 +632,7 @@ DoClose:
 
             If Not DoesFieldExist("articles", "resourceprofile") Then
 
-                Dim sSql1 As String = "alter table articles ADD COLUMN [resourceprofile] number)"
+                Dim sSql1 As String = "alter table articles ADD COLUMN [resourceprofile] number"
 
                 'Execute the SQL Command
                 runSQL(sSql1)
@@ -643,7 +649,7 @@ DoClose:
 
             If Not DoesFieldExist("articles", "submitdate") Then
 
-                Dim sSql1 As String = "alter table articles ADD COLUMN [submitdate] DATETIME)"
+                Dim sSql1 As String = "alter table articles ADD COLUMN [submitdate] DATETIME"
 
                 'Execute the SQL Command
                 runSQL(sSql1)
@@ -1537,6 +1543,14 @@ DoClose:
 
                 For iIdx As Integer = 0 To rs.Fields.Count - 1
 
+                    sCol = rs.Fields(iIdx).Name
+                    Select Case sCol
+                        Case "ssl"
+                            sCol = "bssl"
+                        Case "delete"
+                            sCol = "bdelete"
+                    End Select
+
                     If rs.Fields(iIdx).Value Is DBNull.Value = False Then
                         Dim sValue As String
                         If rs.Fields(iIdx).Type = ADODB.DataTypeEnum.adBoolean Or rs.Fields(iIdx).Name = "ssl" Then
@@ -1549,18 +1563,10 @@ DoClose:
                             sValue = rs.Fields(iIdx).Value
                         End If
 
-                        sCol = rs.Fields(iIdx).Name
-                        Select Case sCol
-                            Case "ssl"
-                                sCol = "bssl"
-                            Case "delete"
-                                sCol = "bdelete"
-                        End Select
-
                         sData.Append("amr_field=" & sCol & "amr_value=" & MoveFormat(sValue))
 
                     Else
-                        sData.Append("amr_field=" & rs.Fields(iIdx).Name _
+                        sData.Append("amr_field=" & sCol _
                          & "amr_value=")
                     End If
 
@@ -1590,7 +1596,7 @@ DoClose:
                 req.AddParam("table", "_" & sTable)
                 iMoveCount = 1
 
-                sResult = nav.ChilkatSubmitRS("http://" & appData.sURL & "/db/insert.php", req, http)
+                sResult = nav.ChilkatSubmitRS("https://" & appData.sURL & "/db/insert.php", req, http)
 
                 If sResult <> "success" Then
                     Return False
@@ -1845,11 +1851,11 @@ ErrHandler:
 
             Case "amr"
                 req.AddParam("cb", appData.sSerial)
-                xmlStr = nav.ChilkatSubmitRS("http://www.primary-vendor.example/db/select.php", req, http)
+                xmlStr = nav.ChilkatSubmitRS("https://www.primary-vendor.example/db/select.php", req, http)
 
             Case "bka"
                 req.AddParam("cb", appData.bkaSerial)
-                xmlStr = nav.ChilkatSubmitRS("http://www.second-vendor.example/db/select.php", req, http)
+                xmlStr = nav.ChilkatSubmitRS("https://www.second-vendor.example/db/select.php", req, http)
 
         End Select
 
@@ -1916,7 +1922,7 @@ ErrHandler:
 
         req.AddParam("cb", appData.sSerial)
         Dim xmlStr As New Text.StringBuilder
-        xmlStr.Append(nav.ChilkatSubmitRS("http://" & appData.sURL & "/db/select.php", req, http))
+        xmlStr.Append(nav.ChilkatSubmitRS("https://" & appData.sURL & "/db/select.php", req, http))
 
         nav = Nothing
 
@@ -2014,11 +2020,11 @@ tryagain:
     Private Function DoRunSQL(ByVal sql As String, ByVal database As ADODB.Connection, ByVal sDBLoc As String) As Boolean
         On Error GoTo RunSQLErr
         Dim bSuccess As Boolean
+        Dim conn As System.Data.SQLite.SQLiteConnection
 
 
         If InStr(sDBLoc, ".sqlite") > 0 Then
 
-            Dim conn As System.Data.SQLite.SQLiteConnection
             conn = New System.Data.SQLite.SQLiteConnection()
             conn.ConnectionString = "Data Source=" & sDBLoc & ";"
             conn.Open()
@@ -2046,6 +2052,8 @@ tryagain:
 RunSQLErr:
 
         If Err.Number <> 0 Then
+            If conn IsNot Nothing Then conn.Close()
+            If db.State = 1 Then db.Close()
             If InStr(LCase(sql), "alter table") > 0 Then
                 If InStr(Err.Description, "duplicate column") > 0 Then
                     Return True
@@ -2093,11 +2101,11 @@ RunSQLErr:
 
             Case "amr"
                 req.AddParam("cb", appData.sSerial)
-                chilkatError = nav.ChilkatSubmitRS("http://www.primary-vendor.example/db/runsql.php", req, http)
+                chilkatError = nav.ChilkatSubmitRS("https://www.primary-vendor.example/db/runsql.php", req, http)
 
             Case "bka"
                 req.AddParam("cb", appData.bkaSerial)
-                chilkatError = nav.ChilkatSubmitRS("http://www.second-vendor.example/db/runsql.php", req, http)
+                chilkatError = nav.ChilkatSubmitRS("https://www.second-vendor.example/db/runsql.php", req, http)
 
         End Select
 
@@ -2146,7 +2154,7 @@ RunSQLErr:
             req.AddParam("sql", sql)
             req.AddParam("cb", appData.sSerial)
             req.AddParam("dbid", appData.sDBID)
-            chilkatError = nav.ChilkatSubmitRS("http://" & appData.sURL & "/db/runsql.php", req, http)
+            chilkatError = nav.ChilkatSubmitRS("https://" & appData.sURL & "/db/runsql.php", req, http)
 
             nav = Nothing
             req = Nothing
@@ -2272,7 +2280,7 @@ tryRun:
         'Creates a database to save our information in
         '------------------------------------------------
         Try
-            If FileExists(appData.dbLoc) Then
+            If FileExists(sDBLoc) Then
                 Return True
             End If
             Dim cat As New ADOX.Catalog()
@@ -2583,21 +2591,21 @@ CREATE TABLE IF NOT EXISTS `thesaurus` (
                                 If UBound(sValueAr) > 0 Then
 
                                     Dim sTimeAr() As String = Split(sValueAr(1), ":")
-                                    If UBound(sValueAr) > 2 Then
+                                    If UBound(sValueAr) > 1 Then
                                         If UCase(sValueAr(2)) = "PM" Then
-                                            sTimeAr(0) = sTimeAr(0) + 12
+                                            sTimeAr(0) = sTimeAr(0) Mod 12 + 12
                                         End If
 
                                         sNewDate = sNewDate & " " & sTimeAr(0) & ":" & sTimeAr(1) & ":" & sTimeAr(2)
                                     Else
 
-                                        sNewDate = sNewDate
+                                        sNewDate = sNewDate & " " & sTimeAr(0) & ":" & sTimeAr(1) & ":" & sTimeAr(2)
 
                                     End If
 
                                 Else
 
-                                    sNewDate = "2012-01-26 21:07:44"
+                                    sNewDate = sNewDate & " 00:00:00"
 
                                 End If
 

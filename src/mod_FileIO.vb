@@ -17,15 +17,16 @@ Module mod_FileIO
     End Function
 
     Public Function FolderExists(ByVal strPath As String) As Boolean
-        ' GetAttr raises an error for a path it cannot read, and On Error Resume Next keeps that
-        ' error from reaching the caller. The Directory bit is masked out, so a folder that is
-        ' also hidden or read-only still matches.
-        On Error Resume Next
+        ' GetAttr raises an error for a path it cannot read, and the handler then returns False
+        ' without the error reaching the caller. The Directory bit is masked out, so a folder that
+        ' is also hidden or read-only still matches.
+        On Error GoTo NotFound
         If (GetAttr(strPath) And FileAttribute.Directory) = FileAttribute.Directory Then
             FolderExists = True
         Else
             FolderExists = False
         End If
+NotFound:
     End Function
 
     ''' <summary>
@@ -60,39 +61,40 @@ Module mod_FileIO
 
             r = r - 1
 
+            ' li_first is the line of the matching header, and li_last the record's last line: the
+            ' one before the blank or "_properties_end" line that ends it, or the file's last line.
+            ' With no matching header li_first stays past the end, so no line of another record is
+            ' searched.
+            li_first = r + 1
+            li_last = r
+
             'find index
             For li_temp = 0 To r
-                ' li_first is the line of the matching header. It stays 0 when no header matches,
-                ' so an unknown index makes the search start at the top of the file.
                 If las_data(li_temp) = "index: " & ai_index Then
                     li_first = li_temp
                 End If
 
-                If las_data(li_temp) = "" And li_first > 0 Then
-                    li_last = li_temp
+                If (las_data(li_temp) = "" Or InStr(1, las_data(li_temp), "_properties_end") > 0) And li_first < li_temp Then
+                    li_last = li_temp - 1
                     Exit For
                 End If
             Next
-            ' li_last is reset to the last line whatever the scan found, so the property search
-            ' runs from the header to the end of the file, across any later records.
-            li_last = r
 
             'find property and change or set new one
 
             For li_temp = li_first To li_last
-                ' The first line from li_first on that contains the property name anywhere is
-                ' replaced whole by "property: value", and lb_found stops later lines from being
-                ' rewritten. Example: property "title" with value "Cars" turns "title: Old" into
-                ' "title: Cars".
-                If InStr(1, las_data(li_temp), as_property) > 0 And Not lb_found Then
+                ' The first line of the record that begins with "property:" is replaced whole by
+                ' "property: value", and lb_found stops later lines from being rewritten. Example:
+                ' property "title" with value "Cars" turns "title: Old" into "title: Cars".
+                If InStr(1, las_data(li_temp), as_property & ":") = 1 And Not lb_found Then
                     las_data(li_temp) = as_property & ": " & as_value
                     lb_found = True
                 End If
             Next
 
-            ' After a replacement the whole array is written back. Otherwise every line up to
-            ' li_last, which is the last line, is copied and the new property is appended. An
-            ' existing empty file therefore ends up with only the property line and no header.
+            ' After a replacement the whole array is written back. Otherwise the new property is
+            ' written after the record's last line, followed by the lines after it. An existing
+            ' empty file therefore ends up with only the property line and no header.
             If lb_found Then 'wrote data
                 For li_temp = 0 To r
                     lsw_file.WriteLine(las_data(li_temp))
@@ -104,6 +106,9 @@ Module mod_FileIO
                     lsw_file.WriteLine(las_data(li_temp))
                 Next
                 lsw_file.WriteLine(as_property & ": " & as_value)
+                For li_temp = li_last + 1 To r
+                    lsw_file.WriteLine(las_data(li_temp))
+                Next
 
             End If
 
@@ -170,23 +175,24 @@ Module mod_FileIO
 
             r = r - 1
 
+            ' A record without a "_properties_end" or blank line after it runs to the end of the file.
+            ' An index with no header leaves li_first past the end, so nothing is found.
+            li_first = r + 1
+            li_last = r
+
             'find index
             For li_temp = 0 To r
-                ' The header line sets li_first, and the scan stops at a "_properties_end" line
-                ' after it. An index with no header leaves li_first at 0.
+                ' The header line sets li_first, and the scan stops at a "_properties_end" or blank
+                ' line after it.
                 If las_data(li_temp) = "index: " & ai_index Then
                     li_first = li_temp
                 End If
 
-                If InStr(1, las_data(li_temp), "_properties_end") > 0 And li_first > 0 Then
+                If (InStr(1, las_data(li_temp), "_properties_end") > 0 Or las_data(li_temp) = "") And li_first < li_temp Then
                     li_last = li_temp
                     Exit For
                 End If
             Next
-
-            ' As in UpdateFile_new, li_last becomes the last line, so the search runs from the
-            ' header to the end of the file.
-            li_last = r
 
             If ai_index = -99 Then
                 li_first = 0 : li_last = r
@@ -280,23 +286,25 @@ Module mod_FileIO
             ll_size = r
             r = r - 1
 
+            ' The record runs from its header to the blank line after it, or to the end of the
+            ' file. With no matching header li_first stays past the end and every line is kept.
+            li_first = r + 1
+            li_last = r
+
             'find index
             For li_temp = 0 To r
                 If las_data(li_temp) = "index: " & ai_index Then
                     li_first = li_temp
                 End If
 
-                If las_data(li_temp) = "" And li_first > 0 Then
+                If las_data(li_temp) = "" And li_first < li_temp Then
                     li_last = li_temp
                     Exit For
                 End If
             Next
 
-            li_last = r
-
-            ' Lines above the header are copied unchanged. Because li_last is the last line, the
-            ' filter below applies from the header to the end of the file, and the trailing loop
-            ' copies nothing.
+            ' Lines above the header are copied unchanged, the filter below applies to the record,
+            ' and the trailing loop copies the lines after it.
             For li_temp = 0 To li_first - 1
                 lsw_file.WriteLine(las_data(li_temp))
             Next

@@ -95,32 +95,28 @@ Module mod_Find
 
                     ' With the caret past the start and a nonzero iWidth, the search restarts
                     ' after the first word of the selection, so the selected match is not found
-                    ' again in the same place. This InStr is case-sensitive, unlike the loop
-                    ' below. When there is no further match, the outer loop is left and False is
-                    ' returned.
+                    ' again in the same place. Like the loop below, this InStr ignores case. When
+                    ' there is no further match, the selection stays and the search goes on as
+                    ' below, on to the other boxes.
                     If iCurrentPos > 0 AndAlso iWidth <> 0 Then
                         aTemp = Split(tbTextBox.SelectedText, " ")
                         iCurrentPos = tbTextBox.SelectionStart + Len(aTemp(0))
 
                         'get next occurance of keyword away from the current selection
-                        iTemp = InStr(iCurrentPos, sText, appData.originalkeyword) - 1
-                        If iTemp = -1 Then
-                            Exit Do
+                        iTemp = InStr(iCurrentPos + 1, LCase(sText), LCase(appData.originalkeyword)) - 1
+                        If iTemp > -1 Then
+                            ' iTemp is already 0-based, because 1 was taken off InStr's 1-based
+                            ' result.
+                            tbTextBox.SelectionLength = Len(appData.originalkeyword)
+                            tbTextBox.SelectionStart = iTemp
+                            Application.DoEvents()
                         End If
-
-                        ' iTemp is already 0-based, because 1 was taken off InStr's 1-based
-                        ' result.
-                        tbTextBox.SelectionLength = Len(appData.originalkeyword)
-                        tbTextBox.SelectionStart = iTemp
-                        Application.DoEvents()
                     End If
 
                     iSaveTemp = iCurrentPos
-                    ' InStr needs a start of at least 1, so a caret at the very start is moved to
-                    ' 1.
-                    If iCurrentPos = 0 Then
-                        iCurrentPos = 1
-                    End If
+                    ' InStr is 1-based, so the 0-based position after the selection (or the
+                    ' first word) moves up by one; a caret at the very start becomes 1.
+                    iCurrentPos = iCurrentPos + 1
                 End If
             Else
                 iCurrentPos = 1
@@ -190,6 +186,7 @@ Module mod_Find
                                         iCurrentPos = iTemp + Len(appData.originalkeyword)
                                         iCurrentPos = InStr(iCurrentPos, LCase(sText), LCase(appData.originalkeyword))
                                         iTemp = iCurrentPos
+                                        If iCurrentPos = 0 Then bDone = True
                                         appData.articleTxtEdit = iTxtEdit
                                         Exit For
                                     ElseIf sTemp = "{" Then

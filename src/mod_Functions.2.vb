@@ -214,7 +214,7 @@ Partial Module mod_Functions
             ' Cap first letters after punctuation or spaces
             For x = 1 To Len(wrd) - 1
                 ' Capitalize first letter of each line
-                If Mid(wrd, x, 2) = vbCrLf Then
+                If Mid(wrd, x, 2) = vbCrLf AndAlso x + 2 <= Len(wrd) Then
                     Mid(wrd, x + 2, 1) = UCase(Mid(wrd, x + 2, 1))
                 End If
                 ' Capitalize first letter of each word
@@ -342,7 +342,7 @@ RandomNumber_err:
         On Error GoTo err_routine
         ' When more values are requested than the range can supply, the function exits at once and
         ' returns Nothing.
-        If HowMany > ((Upper + 1) - (Lower - 1)) Then Exit Function
+        If HowMany > ((Upper + 1) - Lower) Then Exit Function
 
         Dim i As Integer
         Dim x As Integer

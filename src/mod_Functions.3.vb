@@ -16,9 +16,10 @@ Partial Module mod_Functions
 
     Public Function CleanURL(ByVal sURL As String) As String
 
-        sURL = Replace(sURL, "http://", "")
+        Dim sScheme As String = If(sURL.Trim.StartsWith("https://"), "https://", "http://")
+        sURL = Replace(sURL, sScheme, "")
         sURL = Replace(sURL, "//", "/")
-        sURL = "http://" & sURL
+        sURL = sScheme & sURL
         sURL = Replace(sURL, "<br/>", "")
         sURL = Replace(sURL, "<input", "")
         sURL = Replace(sURL, "/>", "")
@@ -85,7 +86,7 @@ Partial Module mod_Functions
                                 sKey.DeleteValue(sLookup)
                                 sKey.SetValue(My.Application.Info.ProductName, sCorrectString)
                             End If
-                            bName = True
+                            bPath = True
                             Exit For
                         End If
                     Next
@@ -95,7 +96,7 @@ Partial Module mod_Functions
                         If Not sKey.GetValue(My.Application.Info.ProductName) = sCorrectString Then
                             sKey.SetValue(My.Application.Info.ProductName, sCorrectString)
                         End If
-                        bPath = True
+                        bName = True
                     End If
                 End If
                 sKey.Close()

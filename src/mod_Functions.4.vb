@@ -422,7 +422,7 @@ Partial Module mod_Functions
                                 End If
                             Next
                         End If
-                        a = Regex.Split(sNewText, "(" & ff(0) & ")", RegexOptions.IgnoreCase)
+                        a = Regex.Split(sNewText, "(" & Regex.Escape(ff(0)) & ")", RegexOptions.IgnoreCase)
 
                         ' A keyword that never appears is banked so it is recorded as handled.
                         If UBound(a) = 0 Then

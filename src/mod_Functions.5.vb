@@ -203,19 +203,15 @@ Partial Module mod_Functions
     ''' means that when there is no match the error is skipped and the function returns Nothing.
     ''' </summary>
     Public Function GetSubMatch(ByVal inpStr As String, ByVal inpPattern As String, Optional ByVal MatchIndex As Integer = 0) As String
-        MsgBox("A")
         On Error Resume Next
         Dim oMatches As Object, oMatch As Object
         Dim oRegExp As Object = CreateObject("VBScript.RegExp")
-        MsgBox("b")
         oRegExp.Pattern = inpPattern
         oRegExp.IgnoreCase = True
         oRegExp.Global = True
-        MsgBox("c")
         oMatches = oRegExp.Execute(inpStr)
         oMatch = oMatches(0)
         GetSubMatch = oMatch.SubMatches(MatchIndex)
-        MsgBox("d")
     End Function
 
     ''' <summary>
@@ -224,17 +220,14 @@ Partial Module mod_Functions
     ''' </summary>
     Public Function GetAllMatch(ByVal patrn As String, ByVal strng As String, Optional ByVal SubMatchIndex As Integer = -1) As Collection
         Dim colMatches As New Collection
-        MsgBox("A")
         Dim iCount As Object, oMatch As Object, oMatches As Object
         Dim oRegExp As Object = CreateObject("VBScript.RegExp")
-        MsgBox("b")
         oRegExp.Pattern = patrn
         oRegExp.IgnoreCase = True
         oRegExp.Global = True
         oMatches = oRegExp.Execute(strng)
         For Each oMatch In oMatches
             iCount = iCount + 1
-            MsgBox("e")
             If SubMatchIndex >= 0 Then
                 colMatches.Add(oMatch.SubMatches(SubMatchIndex))
             Else
@@ -260,7 +253,7 @@ Partial Module mod_Functions
     Public Function GetURLandAnchor(ByVal html As String) As LA_Struct()
         Dim i As Integer
         If html Is Nothing Then Exit Function
-        Dim mcLinks As MatchCollection = Regex.Matches(html, "(<a.*?>.*?</a>)", RegexOptions.Singleline)
+        Dim mcLinks As MatchCollection = Regex.Matches(html, "(<a\b.*?>.*?</a>)", RegexOptions.Singleline)
         ' The upper bound equals the match count, so the array has one more slot than there are
         ' links and that last slot stays an empty structure.
         ReDim GetURLandAnchor(mcLinks.Count)

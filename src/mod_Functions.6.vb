@@ -60,10 +60,9 @@ Partial Module mod_Functions
                                 sFoundIt = False
                             End If
                         End If
-                        ' The array grows on every pass of the inner loop, including the last one
-                        ' where no further "categ-item" is found, so an empty element follows each
-                        ' page's entries.
-                        ReDim Preserve sReturn(UBound(sReturn) + 1)
+                        ' The array grows after each entry found, so the empty element that the next
+                        ' entry fills follows only the last page's entries.
+                        If lCatsStartAtPos > 0 Then ReDim Preserve sReturn(UBound(sReturn) + 1)
                     End If
                 Loop While lCatsStartAtPos > 0
             Loop While sFoundIt = False
@@ -153,8 +152,11 @@ Partial Module mod_Functions
                         ncID = Replace(ncID, """", "")
                         ncID = Trim(Replace(ncID, "'", ""))
                         sReturn(UBound(sReturn)).value = ncID.Trim
-                        ' The description is cut from the next "<td>" up to the following "</td>".
+                        ' The description is cut from just after the next "<td>" up to the following
+                        ' "</td>"; with no cell left the search ends.
                         lCatsStartAtPos = InStr(lCatsStartAtPos, sNoQuotes, "<td>")
+                        If lCatsStartAtPos = 0 Then Exit Do
+                        lCatsStartAtPos += Len("<td>")
                         nl = InStr(lCatsStartAtPos, sNoQuotes, "</td>")
                         ncID = Mid(sNoQuotes, lCatsStartAtPos, nl - lCatsStartAtPos)
                         ncID = Replace(ncID, """", "")

@@ -48,7 +48,7 @@ Partial Module mod_Functions
         'respose failed
         If InStr(responseHtml, "<error>") > 0 Then
             xDoc.LoadXml(responseHtml)
-            xSession = xDoc.SelectNodes("/thebestspinner/error")
+            xSession = xDoc.SelectNodes("/articlebuilder/error")
             frmMain.lblABApi.Text = "False - " & xSession.Item(0).InnerText
             Exit Function
         End If
@@ -69,7 +69,7 @@ Partial Module mod_Functions
         ' categories stay in place.
         If InStr(responseHtml, "<error>") > 0 Then
             xDoc.LoadXml(responseHtml)
-            xSession = xDoc.SelectNodes("/thebestspinner/error")
+            xSession = xDoc.SelectNodes("/articlebuilder/error")
             frmMain.lblABApi.Text = "False - " & xSession.Item(0).InnerText
             Exit Function
         End If
@@ -110,9 +110,6 @@ Partial Module mod_Functions
         ' The reply holds the queries already used, and it is converted implicitly from text: a
         ' maximum of 50 with "12" used gives 38.
         iRemainingQueries = iMaxQueries - responseHtml
-        ' A computed result of 0 is shown as the full maximum, so 50 used out of 50 displays as 50
-        ' remaining.
-        If iRemainingQueries = 0 Then iRemainingQueries = iMaxQueries
         frmMain.lblABApi.Text = "Remaining Daily API Queries: " & iRemainingQueries & " out of " & iMaxQueries
         frmMain.cboABMinWords.Items.Clear()
         ' Fills the list with minimum word counts from 300 to 1000 in steps of 100.
@@ -548,11 +545,12 @@ Partial Module mod_Functions
 
                 iEnd = InStr(iStart, html, ">")
                 sData = Mid(html, iStart, iEnd - iStart)
-                ' Adding 5 skips past "name=" itself.
+                ' Adding 5 skips past "name=" itself; a tag with no name gives back ID.
+                If InStr(sData, "name=") = 0 Then Return ID
                 iStart = InStr(sData, "name=") + 5
-                ' When name is the last attribute before ">", no space follows, the length comes
-                ' out negative and the handler returns ID.
+                ' When name is the last attribute before ">", the value runs to the end of the tag.
                 iEnd = InStr(iStart, sData, " ")
+                If iEnd = 0 Then iEnd = Len(sData) + 1
                 sData = Mid(sData, iStart, iEnd - iStart)
                 Return sData
             End If

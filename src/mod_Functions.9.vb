@@ -5,8 +5,8 @@ Partial Module mod_Functions
     ''' <summary>
     ''' Reads a page's title, meta description and meta keywords into the ByRef arguments and keeps
     ''' the caller's values for any that stay Nothing. It returns True, or Nothing (seen as False)
-    ''' when the page is reported as a 404 error. The cleaned tags are cut to 40 characters or
-    ''' fewer.
+    ''' when the page is reported as a 404 error. The fetched tags are cut to 40 characters or
+    ''' fewer; a spintext URL's placeholder prompts are kept whole.
     ''' </summary>
     Public Function BKAFetch(ByVal sUrl As String, ByRef sTitle As String, ByRef sTags As String, ByRef sDesc As String) As Boolean
         Dim oNav As New cls_Nav
@@ -38,7 +38,7 @@ Partial Module mod_Functions
             If iStart > 0 Then
                 iStart = iStart + Len("<title>")
                 iStop = InStr(LCase(sHtml), "</title>", CompareMethod.Binary)
-                sTitle = Mid(sHtml, iStart, iStop - iStart)
+                If iStop > iStart Then sTitle = Mid(sHtml, iStart, iStop - iStart)
             End If
             Dim aryMetas() As String
             ' Splitting on "<" leaves each tag's body in its own element, so every element can be
@@ -101,7 +101,7 @@ Partial Module mod_Functions
         ' would overflow is skipped, but a later, shorter tag can still get in. For "seo,
         ' marketing, web design, search engines, tools", the 14-character "search engines" is
         ' skipped at length 26, then "tools" fits and gives "seo, marketing, web design, tools".
-        If Len(sTags) > 40 Then
+        If Len(sTags) > 40 And InStr(sUrl, "{", CompareMethod.Binary) = 0 Then
             'tags are too long, find valid tags and piece back together
             Dim aryTags() As String
             aryTags = Split(sTags, ",")
@@ -141,6 +141,7 @@ Partial Module mod_Functions
             Dim oResp As System.Net.HttpWebResponse = oReq.GetResponse()
             Dim oSR As System.IO.StreamReader = New StreamReader(oResp.GetResponseStream)
             sHtml = oSR.ReadToEnd
+            oResp.Close()
         Catch ex As Exception
             sHtml = "ERROR! " + ex.Message.ToString
         End Try

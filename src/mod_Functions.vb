@@ -95,7 +95,7 @@ Partial Module mod_Functions
 
     Function GetSpecialfolder() As String
         Dim strTemp As String
-        strTemp = CType(Environment.SpecialFolder.ApplicationData, Environment.SpecialFolder).ToString
+        strTemp = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)
         Return strTemp
     End Function
     Public Sub OpenBrowser(ByVal url As String, Optional ByVal bBuiltInBrowser As Boolean = False)

@@ -76,7 +76,7 @@ Module mod_GetSteps
             ' contents kept so both sets share one list; the new size adds the number of split
             ' pieces.
             If Not signupSteps Is Nothing Then
-                pos = UBound(signupSteps)
+                pos = UBound(signupSteps) + 1
                 ReDim Preserve signupSteps(UBound(signupSteps) + 1 + UBound(steps))
             Else
                 pos = 0
@@ -116,7 +116,7 @@ Module mod_GetSteps
             steps = Split(s_steps_str, appData.sValidationDelimiter)
 
             If Not submitSteps Is Nothing Then
-                pos = UBound(submitSteps)
+                pos = UBound(submitSteps) + 1
                 ReDim Preserve submitSteps(UBound(submitSteps) + 1 + UBound(steps))
             Else
                 pos = 0
@@ -153,7 +153,7 @@ Module mod_GetSteps
             steps = Split(s_steps_str, "===")
 
             If Not submitErrors Is Nothing Then
-                pos = UBound(submitErrors)
+                pos = UBound(submitErrors) + 1
                 ReDim Preserve submitErrors(UBound(submitErrors) + 1 + UBound(steps))
             Else
                 pos = 0
@@ -212,7 +212,7 @@ Module mod_GetSteps
             steps = Split(s_steps_str, "===")
 
             If Not confirmAttribs Is Nothing Then
-                pos = UBound(confirmAttribs)
+                pos = UBound(confirmAttribs) + 1
                 ReDim Preserve confirmAttribs(UBound(confirmAttribs) + 1 + UBound(steps))
             Else
                 pos = 0
@@ -246,7 +246,7 @@ Module mod_GetSteps
             steps = Split(s_steps_str, "===")
 
             If Not confirmErrors Is Nothing Then
-                pos = UBound(confirmErrors)
+                pos = UBound(confirmErrors) + 1
                 ReDim Preserve confirmErrors(UBound(confirmErrors) + 1 + UBound(steps))
             Else
                 pos = 0
@@ -255,10 +255,12 @@ Module mod_GetSteps
 
             Dim i As Integer
             For i = 0 To UBound(steps)
-                step_settings = Split(steps(i), ",")
-                confirmErrors(pos).type = step_settings(0)
-                confirmErrors(pos).code = step_settings(1)
-                pos += 1
+                If steps(i) <> "" Then
+                    step_settings = Split(steps(i), ",")
+                    confirmErrors(pos).type = step_settings(0)
+                    confirmErrors(pos).code = step_settings(1)
+                    pos += 1
+                End If
             Next i
         End If
 
@@ -274,7 +276,7 @@ Module mod_GetSteps
             steps = Split(s_steps_str, "===")
 
             If Not loginSteps Is Nothing Then
-                pos = UBound(loginSteps)
+                pos = UBound(loginSteps) + 1
                 ReDim Preserve loginSteps(UBound(loginSteps) + 1 + UBound(steps))
             Else
                 pos = 0
@@ -328,7 +330,7 @@ Module mod_GetSteps
             steps = Split(s_steps_str, appData.sValidationDelimiter)
 
             If Not signupSteps Is Nothing Then
-                pos = UBound(signupSteps)
+                pos = UBound(signupSteps) + 1
                 ReDim Preserve signupSteps(UBound(signupSteps) + 1 + UBound(steps))
             Else
                 pos = 0
@@ -391,7 +393,7 @@ Module mod_GetSteps
 
             ' BKA confirmation attributes are added after the AMR ones in the same array.
             If Not confirmAttribs Is Nothing Then
-                pos = UBound(confirmAttribs)
+                pos = UBound(confirmAttribs) + 1
                 ReDim Preserve confirmAttribs(UBound(confirmAttribs) + 1 + UBound(steps))
             Else
                 pos = 0
@@ -424,7 +426,7 @@ Module mod_GetSteps
 
             ' BKA login steps follow the AMR login steps in loginSteps.
             If Not loginSteps Is Nothing Then
-                pos = UBound(loginSteps)
+                pos = UBound(loginSteps) + 1
                 ReDim Preserve loginSteps(UBound(loginSteps) + 1 + UBound(steps))
             Else
                 pos = 0

@@ -41,7 +41,7 @@ Module mod_Import
     ''' product's site array and the import array, and then appends the outcome to that domain's
     ''' "Testing:" line in the report.
     ''' </summary>
-    Private Sub oCrap_SiteList_Complete(ByVal sDomain As String, ByVal bExists As Boolean, ByVal bInSiteList As Boolean, ByVal sType As String, ByVal pr As String, ByVal bFolder As Boolean)
+    Private Sub oCrap_SiteList_Complete(ByVal sDomain As String, ByVal bExists As Boolean, ByVal bInSiteList As Boolean, ByVal sType As String, ByVal pr As String, ByVal bFolder As Boolean) Handles oCrap.SiteList_Complete
 ' Locks so that completions running at the same time update the counters, arrays and report one by
 ' one.
 SyncLock oCrap
@@ -205,7 +205,9 @@ SyncLock oCrap
     ''' appended.
     ''' </summary>
     Private Sub oCrap_SiteList_ThreadStart(ByVal sDomain As String) Handles oCrap.SiteList_ThreadStart
-        sReport = "Testing: " + sDomain + vbCrLf + sReport
+        SyncLock oCrap
+            sReport = "Testing: " + sDomain + vbCrLf + sReport
+        End SyncLock
     End Sub
     ''' <summary>
     ''' Lowered by one each time a site check completes.

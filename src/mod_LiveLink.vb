@@ -134,6 +134,7 @@ Namespace ArticleMarketingRobot
             StatusBar.Panels(1).Text = "Gathering Stored LiveLink Data - Please Wait (Step 1)"
 
             If frm_LiveLink.rbCurrent.Checked = True Then
+                If frmMain.lstBookmarks.Text = "" Then MsgBox("Select a bookmark in the list first", , "Error") : GoTo Finish
                 Dim sBookmarkParts() As String
                 sBookmarkParts = Split(frmMain.lstBookmarks.Text, " - ")
                 iBookmarkID = CInt(sBookmarkParts(0))
@@ -245,41 +246,41 @@ Namespace ArticleMarketingRobot
                                 End If
                                 iCount += 1
                                 If frm_LiveLink.rbHTML.Checked = True Then
-                                    sText &= "<p>" & sites(results(i).index).url & ", PR: " & sites(results(i).index).pr & ", " & results(i).sTitles(j) & ", " & results(i).approvalStatus(j) & ", <a href=" & results(i).sLinks(j) & " target=blank>" & results(i).sLinks(j) & "</a></p>"
+                                    sText &= "<p>" & sites_bka(results(i).index).url & ", PR: " & sites_bka(results(i).index).pr & ", " & results(i).sTitles(j) & ", " & results(i).approvalStatus(j) & ", <a href=" & results(i).sLinks(j) & " target=blank>" & results(i).sLinks(j) & "</a></p>"
 
                                 ElseIf frm_LiveLink.rbPlainText.Checked = True Then
 
                                     sText &= results(i).sLinks(j) & vbCrLf
 
                                 ElseIf frm_LiveLink.rbCSV.Checked = True Then
-                                    sText &= """" & sites(results(i).index).url & """,""PR: ""," & """" & sites(results(i).index).pr & """" & ",""" & Replace(results(i).sTitles(j), ",", """") & """" & ",""" & results(i).approvalStatus(j) & """" & ",""" & Replace(results(i).sLinks(j), ",", """") & """" & vbCrLf
+                                    sText &= """" & sites_bka(results(i).index).url & """,""PR: ""," & """" & sites_bka(results(i).index).pr & """" & ",""" & Replace(results(i).sTitles(j), """", """""") & """" & ",""" & results(i).approvalStatus(j) & """" & ",""" & Replace(results(i).sLinks(j), """", """""") & """" & vbCrLf
                                 Else
                                     'RSS
 
-                                    If InStr(results(i).sLinks(j), "http://") > 0 Then
+                                    If InStr(results(i).sLinks(j), "http://") > 0 Or InStr(results(i).sLinks(j), "https://") > 0 Then
                                         Dim sLink As String
                                         sLink = results(i).sLinks(j)
 
                                         sLink = Replace(sLink, "&", "&amp;")
 
-                                        sItems &= "<item>" & vbCrLf & "<title>" & results(i).sTitles(j) & "</title>" & vbCrLf & "<link>" & sLink & "</link>" & vbCrLf & "<guid>" & sLink & "</guid>" & vbCrLf & "<pubDate>" & Format(Now, "R") & "</pubDate>" & vbCrLf & "<description><![CDATA[" & SpinIt2(frm_LiveLink.txtArtDesc.Text, "RSS Article Description", False) & "]]></description>" & vbCrLf & "</item>"
+                                        sItems &= "<item>" & vbCrLf & "<title>" & System.Security.SecurityElement.Escape(results(i).sTitles(j)) & "</title>" & vbCrLf & "<link>" & sLink & "</link>" & vbCrLf & "<guid>" & sLink & "</guid>" & vbCrLf & "<pubDate>" & Format(Now, "R") & "</pubDate>" & vbCrLf & "<description><![CDATA[" & SpinIt2(frm_LiveLink.txtArtDesc.Text, "RSS Article Description", False) & "]]></description>" & vbCrLf & "</item>"
                                         iItemCount += 1
 
                                         If frm_LiveLink.cboMax.Text <> "Unlimited" Then
-                                            If FolderExists(appData.MyDocs & "RSSXML LiveLinks for " & frmMain.lstAccts.Text) = False Then
-                                                MkDir(appData.MyDocs & "RSSXML LiveLinks for " & frmMain.lstAccts.Text)
+                                            If FolderExists(appData.MyDocs & "RSSXML LiveLinks for " & sAccount) = False Then
+                                                MkDir(appData.MyDocs & "RSSXML LiveLinks for " & sAccount)
                                             End If
 
                                             If iItemCount = CDbl(frm_LiveLink.cboMax.Text) Then
                                                 bOpenFile = False
                                                 iItemCount = 0
                                                 sFileName = RandomString(15) & ".xml"
-                                                sFilePath = appData.MyDocs & "RSSXML LiveLinks for " & frmMain.lstAccts.Text & "\" & Regex.Replace(sFileName, "[?:\/*""<>|]", "")
+                                                sFilePath = appData.MyDocs & "RSSXML LiveLinks for " & sAccount & "\" & Regex.Replace(sFileName, "[?:\/*""<>|]", "")
                                                 sFeed = sPart & sItems & "</channel>" & vbCrLf & "</rss>"
 
                                                 sItems = ""
 
-                                                sFilePath = appData.MyDocs & "RSSXML LiveLinks for " & frmMain.lstAccts.Text & "\" & Regex.Replace(sFileName, "[?:\/*""<>|]", "")
+                                                sFilePath = appData.MyDocs & "RSSXML LiveLinks for " & sAccount & "\" & Regex.Replace(sFileName, "[?:\/*""<>|]", "")
                                                 WriteToFile(sFilePath, sFeed, False, "UTF-16", True)
                                             End If
                                         End If
@@ -305,7 +306,7 @@ Namespace ArticleMarketingRobot
                     sFinalFeed = sPart & sItems & "</channel>" & vbCrLf & "</rss>"
                     WriteToFile(sFilePath, sFinalFeed, False, "UTF-16", True)
                 End If
-            Else
+            ElseIf frm_LiveLink.rbRSS.Checked = True Then
                 If FolderExists(appData.MyDocs & "RSSXML LiveLinks for " & sAccount) = False Then
                     MkDir(appData.MyDocs & "RSSXML LiveLinks for " & sAccount)
                 End If
@@ -480,7 +481,7 @@ Finish:
 
         End Sub
 
-        Private Sub oLiveLink_Complete(ByVal index As Integer, ByVal sLinks() As String, ByVal approvalStatus() As String, ByVal sTitles() As String, ByVal artTitle As String, ByVal rowid As String)
+        Private Sub oLiveLink_Complete(ByVal index As Integer, ByVal sLinks() As String, ByVal approvalStatus() As String, ByVal sTitles() As String, ByVal artTitle As String, ByVal rowid As String) Handles oLiveLink.Complete
             SyncLock oLiveLink
 
                 Dim sRowIDs() As String

@@ -9,7 +9,7 @@ Namespace ArticleMarketingRobot
 ''' each result file by renaming it to ".locked" and splits it into records and fields. It writes
 ''' batched row updates through cls_dbData, guarded by appData.bDBUpdateInProgress so runs do not
 ''' overlap. The ThreadStart and completion handlers share sReport, the counters and throttle, and
-''' the completion handlers change them only under SyncLock.
+''' change them only under one SyncLock.
 ''' </summary>
 Module mod_Submit
 
@@ -23,11 +23,12 @@ Module mod_Submit
     End Structure
 
     ''' <summary>
-    ''' ThreadStart handles the ThreadStart events of both objects, and the completion handlers use
-    ''' these same objects as their SyncLock targets.
+    ''' ThreadStart handles the ThreadStart events of both objects; it and the completion handlers
+    ''' share oReportLock as their SyncLock target.
     ''' </summary>
     Private WithEvents oSubmit_AMR As cls_Submit
     Private WithEvents oSubmit_Bookmark As cls_Submit_Bookmark
+    Private ReadOnly oReportLock As New Object
 
     ''' <summary>
     ''' One parsed submission result; the update routines fill it from a result-file record, using
@@ -211,7 +212,7 @@ Module mod_Submit
             o.AddParam("bSched", bSched)
             o.AddParam("id", id)
             o.AddParam("email", email)
-            o.AddParam("iArticleMethod", "0")
+            o.AddParam("iArticleMethod", iArticleMethod)
             o.AddParam("artLoc", artLoc_mr)
             o.AddParam("iLimit", iLimit)
             o.AddParam("idno", idno)
@@ -318,6 +319,9 @@ Module mod_Submit
                     End If
 
                     siteData = Split(aData(i), "[amr]")
+                    ' A record missing fields, or whose success field is no boolean, is skipped.
+                    If UBound(siteData) < 6 Then Continue For
+                    Try : o_result.bSuccess = siteData(3) : Catch : Continue For : End Try
                     If Not siteData(1).Trim = "" Then
                         email = siteData(0)
                         articleID = siteData(1)
@@ -473,6 +477,9 @@ Module mod_Submit
                     End If
 
                     siteData = Split(aData(i), "[amr]")
+                    ' A record missing fields, or whose success field is no boolean, is skipped.
+                    If UBound(siteData) < 12 Then Continue For
+                    Try : o_result.bSuccess = siteData(3) : Catch : Continue For : End Try
                     If Not siteData(1).Trim = "" Then
                         email = siteData(0)
                         artid = siteData(1)
@@ -534,7 +541,7 @@ Module mod_Submit
                         End If
 
                         ' Account-per-site row; its confirmed, type, status and quickresult values
-                        ' come from the in-memory sites entry located below.
+                        ' come from the in-memory sites entry located below, when there is one.
                         oDB.NewStruct("select email, idno, penid, authorpage, penname, confirmed, status, type, quickresult, confirmcount, badsubmitcount  from accountstosites where email = '" & Replace(email, "'", "''") & "' and idno = " & sitecount, "")
                         iDBCount = iDBCount + 1
                         Dim bChanged As Boolean
@@ -551,7 +558,7 @@ Module mod_Submit
 
                         ' Only site types "ams", "ad" and "af" keep the reported pen id; every
                         ' other type stores an empty one.
-                        Select Case sites(siteIndex).type
+                        Select Case If(bChanged, sites(siteIndex).type, "")
                             Case Is = "ams", "ad", "af"
                                 Try
                                     oDB.AddParam("penid", o_result.penid)
@@ -570,13 +577,15 @@ Module mod_Submit
                         oDB.AddParam("email", email)
                         oDB.AddParam("idno", sitecount)
                         oDB.AddParam("penname", o_result.penname)
-                        oDB.AddParam("confirmed", sites(siteIndex).bConfirmed)
-                        oDB.AddParam("type", sites(siteIndex).type)
-                        oDB.AddParam("status", sites(siteIndex).status)
+                        If bChanged Then
+                            oDB.AddParam("confirmed", sites(siteIndex).bConfirmed)
+                            oDB.AddParam("type", sites(siteIndex).type)
+                            oDB.AddParam("status", sites(siteIndex).status)
+                        End If
                         ' Writing this row resets both counters to 0.
                         oDB.AddParam("confirmcount", 0)
                         oDB.AddParam("badsubmitcount", 0)
-                        oDB.AddParam("quickresult", sites(siteIndex).quickResult)
+                        If bChanged Then oDB.AddParam("quickresult", sites(siteIndex).quickResult)
                         If iDBCount >= deleteSize Then
                             oDB.DoDB(False, bShowStatus)
                             iDBCount = 0
@@ -703,17 +712,19 @@ Module mod_Submit
     ''' matching sProduct; the completion handler finds that tail and appends the outcome.
     ''' </summary>
     Private Sub ThreadStart(ByVal sProduct As String, ByVal index As Integer, ByVal artID As Integer, ByVal email As String) Handles oSubmit_AMR.ThreadStart, oSubmit_Bookmark.ThreadStart
-        Select Case sProduct
-            Case "amr"
-                sReport = "Submitting: " & email & " - ID: " & artID & " - " & Now & " - (" & sites(index).type & ") - " & sites(index).idno & ": " & sites(index).url.Trim & vbCrLf & sReport
-            Case "bka"
-                sReport = "Submitting: " & email & " - ID: " & artID & " - " & Now & " - (" & sites_bka(index).type & ") - " & sites_bka(index).idno & ": " & sites_bka(index).url.Trim & vbCrLf & sReport
-        End Select
+        SyncLock oReportLock
+            Select Case sProduct
+                Case "amr"
+                    sReport = "Submitting: " & email & " - ID: " & artID & " - " & Now & " - (" & sites(index).type & ") - " & sites(index).idno & ": " & sites(index).url.Trim & vbCrLf & sReport
+                Case "bka"
+                    sReport = "Submitting: " & email & " - ID: " & artID & " - " & Now & " - (" & sites_bka(index).type & ") - " & sites_bka(index).idno & ": " & sites_bka(index).url.Trim & vbCrLf & sReport
+            End Select
+        End SyncLock
     End Sub
 
-    Private Sub oSubmit_BKA_Complete(ByVal index As Integer, ByVal bsuccess As Boolean, ByVal BookmarkURL As String, ByVal sTitle As String, ByVal html As String)
+    Private Sub oSubmit_BKA_Complete(ByVal index As Integer, ByVal bsuccess As Boolean, ByVal BookmarkURL As String, ByVal sTitle As String, ByVal html As String) Handles oSubmit_Bookmark.Complete
         ' Serialises completion updates to the shared report, counters and throttle.
-        SyncLock oSubmit_Bookmark
+        SyncLock oReportLock
 
             ' The local sites array shadows the module's article list with sites_bka, so the
             ' report code below reads bookmark sites.
@@ -741,9 +752,9 @@ Module mod_Submit
                 If Not reason = "" Then
                     ' Start 1 and count 1 replace only the first match. Because lines are
                     ' prepended, that is the most recent line for this site.
-                    sReport = Replace(sReport, sites(index).idno & ": " & sites(index).url, sites(index).idno & ": " & sites(index).url.Trim & " - completed - " & sResult & " (" & reason & ")", 1, 1)
+                    sReport = Replace(sReport, sites(index).idno & ": " & sites(index).url.Trim, sites(index).idno & ": " & sites(index).url.Trim & " - completed - " & sResult & " (" & reason & ")", 1, 1)
                 Else
-                    sReport = Replace(sReport, sites(index).idno & ": " & sites(index).url, sites(index).idno & ": " & sites(index).url.Trim & " - completed - " & sResult, 1, 1)
+                    sReport = Replace(sReport, sites(index).idno & ": " & sites(index).url.Trim, sites(index).idno & ": " & sites(index).url.Trim & " - completed - " & sResult, 1, 1)
                 End If
 
                 ' Once the report reaches 40000 characters it is cut to its first 35000, dropping
@@ -770,8 +781,8 @@ Module mod_Submit
     ''' <summary>
     ''' Article counterpart of oSubmit_BKA_Complete, reading from the module's sites list.
     ''' </summary>
-    Private Sub oSubmit_Complete(ByVal sProduct As String, ByVal index As Integer, ByVal bsuccess As Boolean, ByVal tmpSubID As Integer, ByVal useSubID As Integer, ByVal artURL As String, ByVal sTitle As String, ByVal html As String, ByVal penid As String, ByVal penname As String, ByVal username As String)
-        SyncLock oSubmit_AMR
+    Private Sub oSubmit_Complete(ByVal sProduct As String, ByVal index As Integer, ByVal bsuccess As Boolean, ByVal tmpSubID As Integer, ByVal useSubID As Integer, ByVal artURL As String, ByVal sTitle As String, ByVal html As String, ByVal penid As String, ByVal penname As String, ByVal username As String) Handles oSubmit_AMR.Complete
+        SyncLock oReportLock
 
             Dim reason As String
             reason = GetQuickReason(html)
@@ -795,10 +806,10 @@ Module mod_Submit
                 End If
                 If Not reason = "" Then
 
-                    sReport = Replace(sReport, sites(index).idno & ": " & sites(index).url, sites(index).idno & ": " & sites(index).url.Trim & " - completed - " & sResult & " (" & reason & ")", 1, 1)
+                    sReport = Replace(sReport, sites(index).idno & ": " & sites(index).url.Trim, sites(index).idno & ": " & sites(index).url.Trim & " - completed - " & sResult & " (" & reason & ")", 1, 1)
                 Else
 
-                    sReport = Replace(sReport, sites(index).idno & ": " & sites(index).url, sites(index).idno & ": " & sites(index).url.Trim & " - completed - " & sResult, 1, 1)
+                    sReport = Replace(sReport, sites(index).idno & ": " & sites(index).url.Trim, sites(index).idno & ": " & sites(index).url.Trim & " - completed - " & sResult, 1, 1)
                 End If
 
                 If Len(sReport) >= 40000 Then

@@ -34,4 +34,18 @@ Public Class DatabaseTests
         Assert.True(rs.EOF)
         CloseRS()
     End Sub
+
+    <Fact>
+    Public Sub StoredDatesKeepTheirTime()
+        runSQL("insert into articlestosites (email, date) values ('us', '10/24/2011 2:05:33 PM')")
+        runSQL("insert into articlestosites (email, date) values ('uk', '24/10/2011 14:05:33')")
+        runSQL("insert into articlestosites (email, date) values ('day', '10/24/2011')")
+        GetRecord("select email, date from articlestosites order by email")
+        Assert.Equal(New Date(2011, 10, 24), rs.Fields("date").Value)
+        rs.MoveNext()
+        Assert.Equal(New Date(2011, 10, 24, 14, 5, 33), rs.Fields("date").Value)
+        rs.MoveNext()
+        Assert.Equal(New Date(2011, 10, 24, 14, 5, 33), rs.Fields("date").Value)
+        CloseRS()
+    End Sub
 End Class

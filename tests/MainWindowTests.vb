@@ -119,11 +119,15 @@ Public Class MainWindowTests
     Public Sub NewProjectIsPostedAndAppearsInTheList()
         main.cmdiWriterLoad.PerformClick()
         Dim ui As New UI
+        ' The service's balance has a decimal point, whatever the user's culture.
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
         ui.Run(Sub() main.cmdiWriterNewProject.PerformClick(),
                Function()
                    Dim f = UI.Open(Of frm_iWriter_NewProject)()
                    If f Is Nothing OrElse Not f.Visible Then Return False
-                   Assert.Equal("Create New Project - Current Balance: $42.5 - Total Project Cost: $0", f.lblProjStats.Text)
+                   Threading.Thread.CurrentThread.CurrentCulture = culture
+                   Assert.Equal("Create New Project - Current Balance: $42,5 - Total Project Cost: $0", f.lblProjStats.Text)
                    f.txtTitle.Text = "Camping gear"
                    f.cboCategory.SelectedIndex = f.cboCategory.FindString("20 - ")
                    f.txtKeywords.Text = "tents, sleeping bags,, stoves"

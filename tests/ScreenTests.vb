@@ -63,6 +63,16 @@ Public Class ReviewTests
     End Sub
 
     <Fact>
+    Public Sub NewProjectScreenWithARefusedKeyShowsNoBalanceAndNoCategories()
+        SignIn(key:="wrong")
+        Using f As New frm_iWriter_NewProject
+            f.Show()
+            Assert.Equal("Create New Project - Current Balance: $0 - Total Project Cost: $0", f.lblProjStats.Text)
+            Assert.Equal({"Select a Category"}, f.cboCategory.Items.Cast(Of String)())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ReplyOtherThanOkLeavesTheScreenOpen()
         SignIn()
         Dim f As New frm_iWriter_ApproveReject With {.sProjID = "101", .sArtID = "9999"}
