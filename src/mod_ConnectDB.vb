@@ -2595,13 +2595,9 @@ CREATE TABLE IF NOT EXISTS `thesaurus` (
                                         If UCase(sValueAr(2)) = "PM" Then
                                             sTimeAr(0) = sTimeAr(0) Mod 12 + 12
                                         End If
-
-                                        sNewDate = sNewDate & " " & sTimeAr(0) & ":" & sTimeAr(1) & ":" & sTimeAr(2)
-                                    Else
-
-                                        sNewDate = sNewDate & " " & sTimeAr(0) & ":" & sTimeAr(1) & ":" & sTimeAr(2)
-
                                     End If
+
+                                    sNewDate = sNewDate & " " & sTimeAr(0) & ":" & sTimeAr(1) & ":" & sTimeAr(2)
 
                                 Else
 
