@@ -2523,10 +2523,10 @@ CREATE TABLE IF NOT EXISTS `thesaurus` (
         Dim sSchema As String
         Dim iStopWatch As Integer
 
-        Dim sCheckCogS As String = LCase(Replace(sql, "'", ""))
+        Dim sSchemaLookup As String = LCase(Replace(sql, "'", ""))
 
-        sCheckCogS &= " "
-        sSchema = GetSQLiteSchema(sCheckCogS)
+        sSchemaLookup &= " "
+        sSchema = GetSQLiteSchema(sSchemaLookup)
         'parse the table name, also look for select count
         sql = Replace(sql, " = true", " = 1")
         sql = Replace(sql, " = 'true'", " = 1")

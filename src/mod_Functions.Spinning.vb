@@ -633,7 +633,6 @@ Partial Module mod_Functions
             sIn = Replace(sIn, ChrW(34), """")
             Dim asciiBytes As Byte()
             Dim utf8Bytes As Byte()
-            Dim str As String
 
             utf8Bytes = System.Text.Encoding.UTF8.GetBytes(sIn)
 
@@ -643,9 +642,7 @@ Partial Module mod_Functions
 
             ' Decoding Latin-1 bytes as ASCII turns every byte above 127 into "?". For example,
             ' "café" comes back as "caf?".
-            str = System.Text.Encoding.ASCII.GetString(asciiBytes)
-
-            Return str
+            Return System.Text.Encoding.ASCII.GetString(asciiBytes)
         Catch
             If sIn Is Nothing Then sIn = ""
             Return sIn

@@ -140,9 +140,7 @@ Partial Module mod_Functions
 
     Public Function ConvertToHTML(ByVal sIn As String) As String
 
-        Dim sOut As String = sIn
-        sOut = Replace(sOut, vbLf, "<br>")
-        Return sOut
+        Return Replace(sIn, vbLf, "<br>")
 
     End Function
 

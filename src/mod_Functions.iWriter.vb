@@ -475,10 +475,10 @@ Partial Module mod_Functions
     End Function
 
     Public Sub ResumeDrawing(ByVal Target As Control, ByVal Redraw As Boolean)
-        ' Sends message 11 to the control's handle with 1 as the third argument. SuspendDrawing
+        ' Sends WM_SETREDRAW to the control's handle with 1 as the third argument. SuspendDrawing
         ' sends the same message with 0, and Refresh then repaints the control when Redraw is
         ' True.
-        SendMessage(Target.Handle, 11, 1, 0)
+        SendMessage(Target.Handle, WM_SETREDRAW, 1, 0)
         If Redraw Then
             Target.Refresh()
         End If
@@ -486,7 +486,7 @@ Partial Module mod_Functions
 
     Public Sub SuspendDrawing(ByVal Target As Control)
         ' Reading Target.Handle creates the window handle if the control does not yet have one.
-        SendMessage(Target.Handle, 11, 0, 0)
+        SendMessage(Target.Handle, WM_SETREDRAW, 0, 0)
     End Sub
 
     Sub ResumeDrawing(ByVal Target As Control)

@@ -94,9 +94,7 @@ Partial Module mod_Functions
     Public Const CSIDL_PERSONAL As Integer = 5
 
     Function GetSpecialfolder() As String
-        Dim strTemp As String
-        strTemp = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)
-        Return strTemp
+        Return Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)
     End Function
     Public Sub OpenBrowser(ByVal url As String, Optional ByVal bBuiltInBrowser As Boolean = False)
         If bBuiltInBrowser Then

@@ -24,7 +24,7 @@ Module mod_Import
     ''' </summary>
     Private countY As Integer
     Private countN As Integer
-    Private WithEvents oCrap As cls_Import
+    Private WithEvents oImport As cls_Import
     Private sProduct As String
     ''' <summary>
     ''' Entries start at index 1, because the count is raised before each ReDim, so index 0 is never
@@ -41,10 +41,10 @@ Module mod_Import
     ''' product's site array and the import array, and then appends the outcome to that domain's
     ''' "Testing:" line in the report.
     ''' </summary>
-    Private Sub oCrap_SiteList_Complete(ByVal sDomain As String, ByVal bExists As Boolean, ByVal bInSiteList As Boolean, ByVal sType As String, ByVal pr As String, ByVal bFolder As Boolean) Handles oCrap.SiteList_Complete
+    Private Sub oImport_SiteList_Complete(ByVal sDomain As String, ByVal bExists As Boolean, ByVal bInSiteList As Boolean, ByVal sType As String, ByVal pr As String, ByVal bFolder As Boolean) Handles oImport.SiteList_Complete
 ' Locks so that completions running at the same time update the counters, arrays and report one by
 ' one.
-SyncLock oCrap
+SyncLock oImport
             'core to record pass/fail result//
             Dim bSuccess As Boolean
             Dim iNewIdno As Integer
@@ -204,8 +204,8 @@ SyncLock oCrap
     ''' Adds this domain's "Testing:" line at the top of the report, where its result is later
     ''' appended.
     ''' </summary>
-    Private Sub oCrap_SiteList_ThreadStart(ByVal sDomain As String) Handles oCrap.SiteList_ThreadStart
-        SyncLock oCrap
+    Private Sub oImport_SiteList_ThreadStart(ByVal sDomain As String) Handles oImport.SiteList_ThreadStart
+        SyncLock oImport
             sReport = "Testing: " + sDomain + vbCrLf + sReport
         End SyncLock
     End Sub
